@@ -52,6 +52,7 @@ Public Class frmSourceManager
                 txtFOIDfield.Text = "FOID"
             Case 3
                 groupPostGIS.Visible = True
+                lnkTest.Enabled = True
                 txtFOIDfield.Text = "FOID"
                 txtGEOMfields.Enabled = True
                 Label9.Text = "(eg mySchema.tree)"
@@ -83,6 +84,7 @@ Public Class frmSourceManager
     ''' overwritten. A first run gets one sample SQL source and the connection file it points to.
     ''' </summary>
     Private Sub CreateStartupSources()
+        IO.Directory.CreateDirectory(GetMyDaldarixDesktopDataFolder())
         Dim JSONfile = GetMyDaldarixDesktopDataFolder() + "\K-Sources.txt"
         If System.IO.File.Exists(JSONfile) = True Then
         Else
@@ -295,6 +297,7 @@ Public Class frmSourceManager
     ''' The list sits 6 px to the right of the name box.
     ''' </summary>
     Private Sub LoadExistingFeatures()
+        IO.Directory.CreateDirectory(GetMyDaldarixFormsFolder())
         Dim sJSONfiles As String() = System.IO.Directory.GetFiles((GetMyDaldarixFormsFolder), "*.JSN")
         lstExistingFeatures.Items.Clear()
         For Each sFile As String In sJSONfiles

@@ -1,0 +1,118 @@
+Public Class SourceManagerTests
+    Inherits Sandbox
+
+    <Fact>
+    Public Sub FirstStartWritesTheSampleSourceAndShowsIt()
+        Dim frm = Shown(Of frmSourceManager)()
+        Assert.Equal({"ConnectionTest", "<New Source>"}, frm.cboDataSources.Items.Cast(Of String))
+        Assert.Equal("ConnectionTest", frm.cboDataSources.Text)
+        Assert.Equal("Microsoft SQL", frm.cboSourceType.Text)
+        Assert.True(frm.groupSQLconnection.Visible)
+        Assert.Equal(DesktopData & "\ExampleConnection.sqlconnection", frm.txtSQLconnection.Text)
+        Assert.Equal("localhost\DALDARIX;K-Assets;sa;<password>", IO.File.ReadAllText(DesktopData & "/ExampleConnection.sqlconnection"))
+        Assert.Equal({"Ktree", "uKey", "East,North"}, {frm.txtTable.Text, frm.txtFOIDfield.Text, frm.txtGEOMfields.Text})
+    End Sub
+
+    <Fact>
+    Public Sub ANewSourceIsDefinedFromAFormDefinition()
+        IO.Directory.CreateDirectory(Root & "/Forms")
+        IO.File.WriteAllText(Root & "/Forms/Trees.JSN", "FeatureType:""Point""," & Environment.NewLine)
+        Dim frm = Shown(Of frmSourceManager)()
+        frm.cboDataSources.SelectedItem = "<New Source>"
+        Assert.True(frm.txtNewSource.Visible)
+        Assert.Equal({"Trees"}, frm.lstExistingFeatures.Items.Cast(Of String))
+        frm.lstExistingFeatures.SelectedIndex = 0
+        Assert.Equal({"Trees", "Trees", "FOID", "X,Y"}, {frm.txtNewSource.Text, frm.txtTable.Text, frm.txtFOIDfield.Text, frm.txtGEOMfields.Text})
+        frm.btnSave.PerformClick()
+        Assert.Equal({"ConnectionTest", "Trees", "<New Source>"}, frm.cboDataSources.Items.Cast(Of String))
+        Assert.False(frm.txtNewSource.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub ANewSourceWithNoNameIsNotSaved()
+        Dim frm = Shown(Of frmSourceManager)()
+        frm.cboDataSources.SelectedItem = "<New Source>"
+        Dim sBefore As String = IO.File.ReadAllText(DesktopData & "/K-Sources.txt")
+        Dim sSaid As String = AnswerNextBox(Sub() frm.btnSave.PerformClick())
+        Assert.Equal(sBefore, IO.File.ReadAllText(DesktopData & "/K-Sources.txt"))
+        Assert.True(frm.txtNewSource.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub ASavedSourceIsShownAgainAndReplacedInPlace()
+        Dim frm = Shown(Of frmSourceManager)()
+        frm.cboDataSources.SelectedItem = "<New Source>"
+        frm.txtNewSource.Text = "Gullies"
+        frm.cboSourceType.SelectedIndex = 5
+        Assert.Equal("AsText(the_geom)", frm.txtGEOMfields.Text)
+        frm.txtSQLite.Text = DesktopData & "\DBs\Gullies.sqlite"
+        frm.txtTable.Text = "gully"
+        frm.txtFOIDfield.Text = "GID"
+        frm.txtHistoryFields.Text = "InspID,DateInspected"
+        frm.txtInspectionDetails.Text = "tblAsset,GullyID,LatestInspection"
+        frm.btnSave.PerformClick()
+        Assert.Contains("SOURCEFILE:""<DESKTOPDATA>\DBs\Gullies.sqlite"",", IO.File.ReadAllText(DesktopData & "/K-Sources.txt"))
+
+        frm.cboDataSources.SelectedItem = "Gullies"
+        Assert.Equal("SQLite", frm.cboSourceType.Text)
+        Assert.True(frm.groupSQLite.Visible)
+        Assert.Equal({"<DESKTOPDATA>\DBs\Gullies.sqlite", "gully", "GID", "AsText(the_geom)", "InspID,DateInspected", "tblAsset,GullyID,LatestInspection"},
+                     {frm.txtSQLite.Text, frm.txtTable.Text, frm.txtFOIDfield.Text, frm.txtGEOMfields.Text, frm.txtHistoryFields.Text, frm.txtInspectionDetails.Text})
+
+        frm.txtTable.Text = "gullies"
+        frm.btnSave.PerformClick()
+        Dim sSources As String = IO.File.ReadAllText(DesktopData & "/K-Sources.txt")
+        Assert.Single(Text.RegularExpressions.Regex.Matches(sSources, "CLASS:""Gullies"""))
+        Assert.Contains("SOURCETABLE:""gullies"",", sSources)
+        Assert.StartsWith("{" & Environment.NewLine & "CLASS:""ConnectionTest"",", sSources)
+
+        ' The sample has no history details, so the boxes keep what was shown.
+        frm.cboDataSources.SelectedItem = "ConnectionTest"
+        Assert.Equal("Ktree", frm.txtTable.Text)
+        Assert.Equal("InspID,DateInspected", frm.txtHistoryFields.Text)
+    End Sub
+
+    <Fact>
+    Public Sub TheSourceTypeChoosesTheConnectionGroupAndFields()
+        Dim frm = Shown(Of frmSourceManager)()
+        frm.cboSourceType.SelectedIndex = 2
+        Assert.True(frm.groupESRI.Visible)
+        Assert.False(frm.groupSQLconnection.Visible)
+        Assert.False(frm.lnkTest.Enabled)
+        Assert.False(frm.txtFOIDfield.Enabled)
+        Assert.Equal("FOID", frm.txtFOIDfield.Text)
+        frm.cboSourceType.SelectedIndex = 3
+        Assert.True(frm.groupPostGIS.Visible)
+        Assert.True(frm.lnkTest.Enabled)
+        Assert.Equal("(eg mySchema.tree)", frm.Label9.Text)
+        ' An existing source keeps its geometry field when it becomes SQLite.
+        frm.cboSourceType.SelectedIndex = 5
+        Assert.True(frm.groupSQLite.Visible)
+        Assert.True(frm.txtFOIDfield.Enabled)
+        Assert.Equal("East,North", frm.txtGEOMfields.Text)
+        Assert.Equal("(eg Trees)", frm.Label9.Text)
+    End Sub
+
+    <Fact>
+    Public Sub CancelLeavesTheNewSource()
+        Dim frm = Shown(Of frmSourceManager)()
+        frm.cboDataSources.SelectedItem = "<New Source>"
+        frm.txtNewSource.Text = "Unsaved"
+        frm.btnCancel.PerformClick()
+        Assert.False(frm.txtNewSource.Visible)
+        Assert.True(frm.cboDataSources.Visible)
+        Assert.Equal("ConnectionTest", frm.cboDataSources.Text)
+        Assert.Equal(2, frm.cboDataSources.Items.Count)
+    End Sub
+
+    <Fact>
+    Public Sub TheInspectionRelationsShowAndHide()
+        Dim frm = Shown(Of frmSourceManager)()
+        Dim bBefore As Boolean = frm.grpInspectionFields.Visible
+        CallPrivate(frm, "LinkLabel1_LinkClicked", frm.LinkLabel1, Nothing)
+        Assert.NotEqual(bBefore, frm.grpInspectionFields.Visible)
+        CallPrivate(frm, "LinkLabel1_LinkClicked", frm.LinkLabel1, Nothing)
+        Assert.Equal(bBefore, frm.grpInspectionFields.Visible)
+    End Sub
+
+End Class
