@@ -15,10 +15,11 @@ if [ -n "$missing" ]; then
 fi
 
 if [ "${1:-}" != test ]; then
-    dotnet build src -p:AppConfig="$PWD/stubs/StandInProviders.config"
-    dotnet build stubs -o src/bin/Debug/net48
+    # The program's own build with the stand-ins' config, in folders of its own.
+    dotnet build src -p:AppConfig="$PWD/stubs/StandInProviders.config" -p:IntermediateOutputPath=obj/StandIns/ -p:OutDir=bin/StandIns/
+    dotnet build stubs -o src/bin/StandIns
     display=""; [ -z "${DISPLAY:-}" ] && display="xvfb-run -a"
-    exec $display mono src/bin/Debug/net48/dalteTia.exe
+    exec $display mono src/bin/StandIns/dalteTia.exe
 fi
 
 # The PostGIS test's server: role, database and table daltetia / daltetia / public.trees.

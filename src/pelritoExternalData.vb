@@ -106,7 +106,7 @@ Namespace pelritoExternalData
                 Return -1
             End If
             Try
-                Dim dt As DataTable = SimpleQueryWithResults(sSourceName, "SELECT COUNT(*) FROM " & ExtractJSONfield("SOURCETABLE", sRecord))
+                Dim dt As DataTable = RunQuery(sRecord, "SELECT COUNT(*) FROM " & ExtractJSONfield("SOURCETABLE", sRecord))
                 Return Convert.ToInt32(dt.Rows(0)(0))
             Catch ex As Exception
                 sMessage = ex.Message
@@ -118,8 +118,14 @@ Namespace pelritoExternalData
         ''' Runs sql on the source's database; a failure is thrown to the caller.
         ''' </summary>
         Public Function SimpleQueryWithResults(ByVal sSourceName As String, ByVal sql As String) As DataTable
+            Dim sRecord As String = FindSource(sSourceName)
+            If sRecord Is Nothing Then Throw New ArgumentException("Unknown source " & sSourceName)
+            Return RunQuery(sRecord, sql)
+        End Function
+
+        Private Shared Function RunQuery(ByVal sRecord As String, ByVal sql As String) As DataTable
             Dim dt As New DataTable
-            Using conn As Common.DbConnection = OpenConnection(sSourceName)
+            Using conn As Common.DbConnection = OpenConnection(sRecord)
                 Using cmd As Common.DbCommand = conn.CreateCommand()
                     cmd.CommandText = sql
                     Using reader As Common.DbDataReader = cmd.ExecuteReader()
@@ -134,9 +140,7 @@ Namespace pelritoExternalData
             Return sFile.Replace("<DESKTOPDATA>", GetMyDaldarixDesktopDataFolder())
         End Function
 
-        Private Shared Function OpenConnection(ByVal sSourceName As String) As Common.DbConnection
-            Dim sRecord As String = FindSource(sSourceName)
-            If sRecord Is Nothing Then Throw New ArgumentException("Unknown source " & sSourceName)
+        Private Shared Function OpenConnection(ByVal sRecord As String) As Common.DbConnection
             Dim sType As String = ExtractJSONfield("SOURCETYPE", sRecord)
             Dim sSource As String = ExtractJSONfield("SOURCEFILE", sRecord)
             ' Connection files hold "server;database;user;password".

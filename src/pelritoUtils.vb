@@ -314,7 +314,7 @@ Public Class pelritoUtils
     Public Shared Function getCharCount(sStr As String, sChar As String) As Integer
         Dim iPos As Integer = sStr.IndexOf(sChar, 0)
         Dim iCount As Integer = 0
-        While iPos > 0
+        While iPos >= 0
             iCount += 1
             iPos = sStr.IndexOf(sChar, iPos + 1)
         End While
@@ -421,13 +421,13 @@ Public Class pelritoUtils
         If sFieldName = "" Then Return ""
         Dim sFind As String = "," + sFieldName + ":"
         sJSON = "," + sJSON
-        Dim iFProp As Integer = sRet.IndexOf(sFind)
-        If iFProp = -1 Then iFProp = sRet.ToLower.IndexOf(sFind.ToLower)
+        Dim iFProp As Integer = sJSON.IndexOf(sFind)
+        If iFProp = -1 Then iFProp = sJSON.ToLower.IndexOf(sFind.ToLower)
         If iFProp > -1 Then
             Dim iFPropOpen As Integer = sJSON.IndexOf("""", iFProp + 1)
             Dim iFPropClose As Integer = sJSON.IndexOf("""", iFPropOpen + 1)
             If iFPropClose > 0 Then
-                sRet = sRet.Substring(0, iFProp) + sRet.Substring(iFPropClose + 1)
+                sRet = sJSON.Substring(0, iFProp) + sJSON.Substring(iFPropClose + 1)
             End If
         End If
         Dim bEndedByComma As Boolean

@@ -33,21 +33,29 @@ Public MustInherit Class Sandbox
     End Function
 
     ''' <summary>
-    ''' Runs act, answering the first modal box it opens with its default button; returns the box's title.
+    ''' Runs act and hands the first modal box it opens to answer, or closes it; returns that box's title.
     ''' </summary>
-    Protected Shared Function AnswerNextBox(act As Action) As String
+    Protected Shared Function AnswerNextBox(act As Action, Optional answer As Action(Of Form) = Nothing) As String
         Dim sTitle As String = Nothing
+        Dim failure As Exception = Nothing
         Dim t As New Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
                                Dim box As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Modal)
                                If box Is Nothing Then Return
-                               t.Stop()
+                               ' Any further box is closed, so that a failure can't leave one waiting.
+                               If sTitle IsNot Nothing Then box.Close() : Return
                                sTitle = box.Text
-                               box.Close()
+                               Try
+                                   If answer IsNot Nothing Then answer(box)
+                               Catch ex As Exception
+                                   failure = ex
+                               End Try
+                               If box.Visible Then box.Close()
                            End Sub
         t.Start()
         act()
         t.Dispose()
+        If failure IsNot Nothing Then Throw failure
         Return sTitle
     End Function
 

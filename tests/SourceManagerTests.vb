@@ -33,7 +33,7 @@ Public Class SourceManagerTests
         Dim frm = Shown(Of frmSourceManager)()
         frm.cboDataSources.SelectedItem = "<New Source>"
         Dim sBefore As String = IO.File.ReadAllText(DesktopData & "/K-Sources.txt")
-        Dim sSaid As String = AnswerNextBox(Sub() frm.btnSave.PerformClick())
+        Assert.NotNull(AnswerNextBox(Sub() frm.btnSave.PerformClick()))
         Assert.Equal(sBefore, IO.File.ReadAllText(DesktopData & "/K-Sources.txt"))
         Assert.True(frm.txtNewSource.Visible)
     End Sub
@@ -113,6 +113,29 @@ Public Class SourceManagerTests
         Assert.NotEqual(bBefore, frm.grpInspectionFields.Visible)
         CallPrivate(frm, "LinkLabel1_LinkClicked", frm.LinkLabel1, Nothing)
         Assert.Equal(bBefore, frm.grpInspectionFields.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub BrowsePutsTheChosenFileInTheConnectionBox()
+        Dim frm = Shown(Of frmSourceManager)()
+        Dim btnBrowse As Button() = {frm.btnSelect, frm.btnSelectSQL, frm.btnMXDsearch, frm.btnPostGiSBrowse, frm.btnOracleSelect, frm.Button1}
+        Dim txtFile As TextBox() = {frm.txtMDB, frm.txtSQLconnection, frm.txtMXD, frm.txtPostGISconnection, frm.txtOracleConnection, frm.txtSQLite}
+        Dim sExtensions As String() = {".csv", ".sqlconnection", ".mxd", ".postgisconnection", ".oracleconnection", ".db"}
+        For iType As Integer = 0 To 5
+            Dim i As Integer = iType
+            Dim sChosen As String = IO.Path.Combine(Root, "chosen" & sExtensions(i))
+            IO.File.WriteAllText(sChosen, "")
+            frm.cboSourceType.SelectedIndex = i
+            txtFile(i).Text = IO.Path.Combine(Root, "current" & sExtensions(i))
+            ' As a user does: the file's name typed into the dialog, then Open.
+            AnswerNextBox(Sub() btnBrowse(i).PerformClick(),
+                          Sub(dialog)
+                              Dim controls = dialog.Controls.Cast(Of Control)
+                              controls.OfType(Of ComboBox).Single(Function(c) c.Text = IO.Path.GetFileName(txtFile(i).Text)).Text = sChosen
+                              controls.OfType(Of Button).Single(Function(b) b.Text = "Open").PerformClick()
+                          End Sub)
+            Assert.Equal(sChosen, txtFile(i).Text)
+        Next
     End Sub
 
 End Class
