@@ -3,7 +3,7 @@ Namespace pelritoExternalData
     ''' <summary>
     ''' The desktop's external data sources: their definitions in K-Sources.txt, the queries in
     ''' K-Queries.txt, and one ADO.NET connection per source type, opened through the provider
-    ''' factory registered under that type's invariant name.
+    ''' factory registered under that type's invariant name, or the one appSettings names for it.
     ''' </summary>
     Public Class DesktopExternalDataSource
 

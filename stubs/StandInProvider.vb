@@ -1,7 +1,8 @@
 ' STAND-IN, for this machine only: it replaces the Microsoft Access engine (System.Data.OleDb),
 ' Microsoft SQL Server (System.Data.SqlClient) and an Oracle server (System.Data.OracleClient),
-' none of which this machine has. StandInProviders.config registers it under those three
-' invariant names. Every statement is handed on to SQLite through Microsoft.Data.Sqlite:
+' none of which this machine has. StandInProviders.config registers it and names it as the
+' provider of the ACCESS, SQL and ORACLE source types. Every statement is handed on to SQLite
+' through Microsoft.Data.Sqlite:
 ' - Access: the .accdb/.mdb file itself is opened as a SQLite database; a CSV folder
 '   (Extended Properties text) is loaded into memory, each .csv file a table named after the
 '   file, its header row the columns.
