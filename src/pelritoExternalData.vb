@@ -144,7 +144,8 @@ Namespace pelritoExternalData
             Dim sType As String = ExtractJSONfield("SOURCETYPE", sRecord)
             Dim sSource As String = ExtractJSONfield("SOURCEFILE", sRecord)
             ' Connection files hold "server;database;user;password".
-            Dim Detail = Function(iField As Integer) getCSVField(iField, ReadCompleteFile(sSource), ";")
+            Dim sDetails As New Lazy(Of String)(Function() ReadCompleteFile(sSource))
+            Dim Detail = Function(iField As Integer) getCSVField(iField, sDetails.Value, ";")
             Dim sInvariant As String
             Dim cs As New Common.DbConnectionStringBuilder
             Select Case sType
