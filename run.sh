@@ -23,8 +23,13 @@ if [ "${1:-}" != test ]; then
 fi
 
 # The PostGIS test's server: role, database and table daltetia / daltetia / public.trees.
-read -r version cluster _ < <(pg_lsclusters -h | head -n 1)
-pg_ctlcluster "$version" "$cluster" start 2>/dev/null || true
+read -r version cluster _ status _ < <(pg_lsclusters -h | head -n 1)
+if [[ "$status" != online* ]]; then
+    # A server of an earlier boot can leave its socket lock behind, naming a process id
+    # that another process may now hold; with the cluster down, no server owns it.
+    rm -f /var/run/postgresql/.s.PGSQL.*.lock
+    pg_ctlcluster "$version" "$cluster" start
+fi
 psql_as_postgres() { PGOPTIONS="-c client_min_messages=warning" runuser -u postgres -- psql -q -v ON_ERROR_STOP=1 "$@"; }
 psql_as_postgres -c "DO \$\$ BEGIN IF NOT EXISTS (SELECT FROM pg_roles WHERE rolname = 'daltetia') THEN CREATE ROLE daltetia LOGIN PASSWORD 'daltetia'; END IF; END \$\$;"
 psql_as_postgres -tc "SELECT 1 FROM pg_database WHERE datname = 'daltetia'" | grep -q 1 || psql_as_postgres -c "CREATE DATABASE daltetia OWNER daltetia"
