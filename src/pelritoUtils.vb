@@ -127,8 +127,8 @@ Public Class pelritoUtils
     End Function
     Private Declare Function WCE_PlaySound Lib "CoreDll.dll" Alias "PlaySound" (ByVal szSound As String, ByVal hMod As IntPtr, _
     ByVal flags As Integer) As Integer
-    Private Declare Function W32_PlaySound Lib "winmm.dll" Alias "PlaySoundA" (ByVal lpszName As String, ByVal hModule As Long, _
-    ByVal iSuspend As Long) As Long
+    Private Declare Function W32_PlaySound Lib "winmm.dll" Alias "PlaySoundA" (ByVal lpszName As String, ByVal hModule As IntPtr, _
+    ByVal iSuspend As Integer) As Integer
     Public Shared Function GetColorFromName(sColor As String) As Drawing.Color
         Select Case sColor
             Case "Black"
@@ -190,7 +190,7 @@ Public Class pelritoUtils
     End Sub
 
     Public Shared Sub pauseForSecs(dSecs As Double)
-        If dSecs < 1 Then
+        If dSecs <= 0 Then
             Application.DoEvents()
             Return
         End If
@@ -307,7 +307,7 @@ Public Class pelritoUtils
 
     Public Shared Function getAppPath() As String
         Dim sPath As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0).FullyQualifiedName)
-        sPath.Trim("\")
+        sPath = sPath.TrimEnd("\")
         Return sPath
     End Function
 
@@ -380,10 +380,11 @@ Public Class pelritoUtils
         If bMinimized Then runProgram.WindowStyle = ProcessWindowStyle.Minimized
         runProgram.WorkingDirectory = Path.GetDirectoryName(strEXE)
         Try
-            Dim myProcess As Process = Process.Start(runProgram)
-            If bWait Then
-                myProcess.WaitForExit()
-            End If
+            Using myProcess As Process = Process.Start(runProgram)
+                If bWait Then
+                    myProcess.WaitForExit()
+                End If
+            End Using
         Catch
             Return False
         End Try
@@ -500,7 +501,7 @@ Public Class pelritoUtils
         Dim sFindField As String = "," & sField & ":"
         Dim iFieldStarts As Integer = sJSON.IndexOf(sFindField)
         If iFieldStarts = -1 Then iFieldStarts = sJSON.ToLower.IndexOf(sFindField.ToLower)
-        If iFieldStarts = -1 Then Return sJSON
+        If iFieldStarts = -1 Then Return sJSON.TrimStart(",")
         Dim iFieldValueStarts As Integer = iFieldStarts + sFindField.Length
         Dim iFieldValueEnds As Integer = sJSON.IndexOf("""", iFieldValueStarts + 1)
         If iFieldValueEnds = -1 Then Return ""
@@ -793,8 +794,8 @@ Public Class pelritoUtils
         For b = 0 To s.Length - 1
             iMul = (b Mod 5) + 2
             ch = CChar(s.Substring(b, 1))
-            b1 = Convert.ToByte(ch)
-            lPin += (iMul * Convert.ToByte(ch))
+            b1 = Convert.ToInt32(ch)
+            lPin += (iMul * Convert.ToInt32(ch))
         Next
         While lPin > 9999
             lPin -= 1357

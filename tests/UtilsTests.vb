@@ -104,6 +104,7 @@ Public Class UtilsTests
                      {pelritoUtils.StandardDate(d, False), pelritoUtils.StandardDate(d, True), pelritoUtils.SQLDate(d, True), pelritoUtils.ShortReadableDate(d), pelritoUtils.LongReadableDate(d), pelritoUtils.ShortReadableTimeAndDate(d), pelritoUtils.StandardURLDate(d)})
         Assert.Matches("^\d{4}$", pelritoUtils.GeneratePIN("Acme", "Bob"))
         Assert.Equal(pelritoUtils.GeneratePIN("Acme", "Bob"), pelritoUtils.GeneratePIN("ACME", "bob"))
+        Assert.Matches("^\d{4}$", pelritoUtils.GeneratePIN("Acme", "Łukasz"))
         Assert.True(pelritoUtils.GenerateStartingFOID() > 200000000)
     End Sub
 
