@@ -36,7 +36,7 @@ Partial Class frmSourceManager
         Me.Label8 = New System.Windows.Forms.Label()
         Me.txtMDB = New System.Windows.Forms.TextBox()
         Me.OpenFileDialog = New System.Windows.Forms.OpenFileDialog()
-        Me.Label9 = New System.Windows.Forms.Label()
+        Me.lblTableExample = New System.Windows.Forms.Label()
         Me.groupSQLconnection = New System.Windows.Forms.GroupBox()
         Me.btnSQLedit = New System.Windows.Forms.Button()
         Me.btnSelectSQL = New System.Windows.Forms.Button()
@@ -56,7 +56,7 @@ Partial Class frmSourceManager
         Me.txtMXD = New System.Windows.Forms.TextBox()
         Me.groupPostGIS = New System.Windows.Forms.GroupBox()
         Me.btnPostGISEdit = New System.Windows.Forms.Button()
-        Me.btnPostGiSBrowse = New System.Windows.Forms.Button()
+        Me.btnPostGISBrowse = New System.Windows.Forms.Button()
         Me.Label12 = New System.Windows.Forms.Label()
         Me.txtPostGISconnection = New System.Windows.Forms.TextBox()
         Me.groupOracleConnection = New System.Windows.Forms.GroupBox()
@@ -71,12 +71,12 @@ Partial Class frmSourceManager
         Me.Label15 = New System.Windows.Forms.Label()
         Me.txtHistoryFields = New System.Windows.Forms.TextBox()
         Me.Label14 = New System.Windows.Forms.Label()
-        Me.LinkLabel1 = New System.Windows.Forms.LinkLabel()
+        Me.lnkInspectionFields = New System.Windows.Forms.LinkLabel()
         Me.lnkCreateTable = New System.Windows.Forms.LinkLabel()
         Me.lstExistingFeatures = New System.Windows.Forms.ListBox()
         Me.groupSQLite = New System.Windows.Forms.GroupBox()
         Me.lnkCreateSQLite = New System.Windows.Forms.LinkLabel()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.btnSQLiteSelect = New System.Windows.Forms.Button()
         Me.Label18 = New System.Windows.Forms.Label()
         Me.txtSQLite = New System.Windows.Forms.TextBox()
         Me.groupAccess.SuspendLayout()
@@ -217,15 +217,15 @@ Partial Class frmSourceManager
         '
         Me.OpenFileDialog.FileName = "OpenFileDialog1"
         '
-        'Label9
+        'lblTableExample
         '
-        Me.Label9.AutoSize = True
-        Me.Label9.Enabled = False
-        Me.Label9.Location = New System.Drawing.Point(268, 141)
-        Me.Label9.Name = "Label9"
-        Me.Label9.Size = New System.Drawing.Size(55, 13)
-        Me.Label9.TabIndex = 19
-        Me.Label9.Text = "(eg Trees)"
+        Me.lblTableExample.AutoSize = True
+        Me.lblTableExample.Enabled = False
+        Me.lblTableExample.Location = New System.Drawing.Point(268, 141)
+        Me.lblTableExample.Name = "lblTableExample"
+        Me.lblTableExample.Size = New System.Drawing.Size(55, 13)
+        Me.lblTableExample.TabIndex = 19
+        Me.lblTableExample.Text = "(eg Trees)"
         '
         'groupSQLconnection
         '
@@ -395,7 +395,7 @@ Partial Class frmSourceManager
         Me.groupPostGIS.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.groupPostGIS.Controls.Add(Me.btnPostGISEdit)
-        Me.groupPostGIS.Controls.Add(Me.btnPostGiSBrowse)
+        Me.groupPostGIS.Controls.Add(Me.btnPostGISBrowse)
         Me.groupPostGIS.Controls.Add(Me.Label12)
         Me.groupPostGIS.Controls.Add(Me.txtPostGISconnection)
         Me.groupPostGIS.Location = New System.Drawing.Point(594, 12)
@@ -416,15 +416,15 @@ Partial Class frmSourceManager
         Me.btnPostGISEdit.Text = "Edit"
         Me.btnPostGISEdit.UseVisualStyleBackColor = True
         '
-        'btnPostGiSBrowse
+        'btnPostGISBrowse
         '
-        Me.btnPostGiSBrowse.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.btnPostGiSBrowse.Location = New System.Drawing.Point(843, 29)
-        Me.btnPostGiSBrowse.Name = "btnPostGiSBrowse"
-        Me.btnPostGiSBrowse.Size = New System.Drawing.Size(37, 25)
-        Me.btnPostGiSBrowse.TabIndex = 11
-        Me.btnPostGiSBrowse.Text = ".."
-        Me.btnPostGiSBrowse.UseVisualStyleBackColor = True
+        Me.btnPostGISBrowse.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.btnPostGISBrowse.Location = New System.Drawing.Point(843, 29)
+        Me.btnPostGISBrowse.Name = "btnPostGISBrowse"
+        Me.btnPostGISBrowse.Size = New System.Drawing.Size(37, 25)
+        Me.btnPostGISBrowse.TabIndex = 11
+        Me.btnPostGISBrowse.Text = ".."
+        Me.btnPostGISBrowse.UseVisualStyleBackColor = True
         '
         'Label12
         '
@@ -565,15 +565,15 @@ Partial Class frmSourceManager
         Me.Label14.TabIndex = 27
         Me.Label14.Text = "History display fields"
         '
-        'LinkLabel1
+        'lnkInspectionFields
         '
-        Me.LinkLabel1.AutoSize = True
-        Me.LinkLabel1.Location = New System.Drawing.Point(12, 218)
-        Me.LinkLabel1.Name = "LinkLabel1"
-        Me.LinkLabel1.Size = New System.Drawing.Size(240, 13)
-        Me.LinkLabel1.TabIndex = 33
-        Me.LinkLabel1.TabStop = True
-        Me.LinkLabel1.Text = "Setup Optional 'Inspection' Management relations"
+        Me.lnkInspectionFields.AutoSize = True
+        Me.lnkInspectionFields.Location = New System.Drawing.Point(12, 218)
+        Me.lnkInspectionFields.Name = "lnkInspectionFields"
+        Me.lnkInspectionFields.Size = New System.Drawing.Size(240, 13)
+        Me.lnkInspectionFields.TabIndex = 33
+        Me.lnkInspectionFields.TabStop = True
+        Me.lnkInspectionFields.Text = "Setup Optional 'Inspection' Management relations"
         '
         'lnkCreateTable
         '
@@ -598,7 +598,7 @@ Partial Class frmSourceManager
         'groupSQLite
         '
         Me.groupSQLite.Controls.Add(Me.lnkCreateSQLite)
-        Me.groupSQLite.Controls.Add(Me.Button1)
+        Me.groupSQLite.Controls.Add(Me.btnSQLiteSelect)
         Me.groupSQLite.Controls.Add(Me.Label18)
         Me.groupSQLite.Controls.Add(Me.txtSQLite)
         Me.groupSQLite.Location = New System.Drawing.Point(594, 337)
@@ -620,15 +620,15 @@ Partial Class frmSourceManager
         Me.lnkCreateSQLite.Text = "Create Database"
         Me.lnkCreateSQLite.Visible = False
         '
-        'Button1
+        'btnSQLiteSelect
         '
-        Me.Button1.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Button1.Location = New System.Drawing.Point(324, 32)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(37, 25)
-        Me.Button1.TabIndex = 11
-        Me.Button1.Text = ".."
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.btnSQLiteSelect.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.btnSQLiteSelect.Location = New System.Drawing.Point(324, 32)
+        Me.btnSQLiteSelect.Name = "btnSQLiteSelect"
+        Me.btnSQLiteSelect.Size = New System.Drawing.Size(37, 25)
+        Me.btnSQLiteSelect.TabIndex = 11
+        Me.btnSQLiteSelect.Text = ".."
+        Me.btnSQLiteSelect.UseVisualStyleBackColor = True
         '
         'Label18
         '
@@ -656,7 +656,7 @@ Partial Class frmSourceManager
         Me.Controls.Add(Me.groupSQLite)
         Me.Controls.Add(Me.lstExistingFeatures)
         Me.Controls.Add(Me.lnkCreateTable)
-        Me.Controls.Add(Me.LinkLabel1)
+        Me.Controls.Add(Me.lnkInspectionFields)
         Me.Controls.Add(Me.grpInspectionFields)
         Me.Controls.Add(Me.groupOracleConnection)
         Me.Controls.Add(Me.groupSQLconnection)
@@ -679,7 +679,7 @@ Partial Class frmSourceManager
         Me.Controls.Add(Me.Label6)
         Me.Controls.Add(Me.txtTable)
         Me.Controls.Add(Me.Label5)
-        Me.Controls.Add(Me.Label9)
+        Me.Controls.Add(Me.lblTableExample)
         Me.Name = "frmSourceManager"
         Me.Text = "K-CalteNor"
         Me.groupAccess.ResumeLayout(False)
@@ -713,7 +713,7 @@ Partial Class frmSourceManager
     Friend WithEvents txtMDB As System.Windows.Forms.TextBox
     Friend WithEvents btnSelect As System.Windows.Forms.Button
     Friend WithEvents OpenFileDialog As System.Windows.Forms.OpenFileDialog
-    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents lblTableExample As System.Windows.Forms.Label
     Friend WithEvents groupSQLconnection As System.Windows.Forms.GroupBox
     Friend WithEvents btnSelectSQL As System.Windows.Forms.Button
     Friend WithEvents Label10 As System.Windows.Forms.Label
@@ -733,7 +733,7 @@ Partial Class frmSourceManager
     Friend WithEvents txtMXD As System.Windows.Forms.TextBox
     Friend WithEvents groupPostGIS As System.Windows.Forms.GroupBox
     Friend WithEvents btnPostGISEdit As System.Windows.Forms.Button
-    Friend WithEvents btnPostGiSBrowse As System.Windows.Forms.Button
+    Friend WithEvents btnPostGISBrowse As System.Windows.Forms.Button
     Friend WithEvents Label12 As System.Windows.Forms.Label
     Friend WithEvents txtPostGISconnection As System.Windows.Forms.TextBox
     Friend WithEvents groupOracleConnection As System.Windows.Forms.GroupBox
@@ -748,13 +748,13 @@ Partial Class frmSourceManager
     Friend WithEvents txtHistoryFields As System.Windows.Forms.TextBox
     Friend WithEvents Label14 As System.Windows.Forms.Label
     Friend WithEvents Label17 As System.Windows.Forms.Label
-    Friend WithEvents LinkLabel1 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnkInspectionFields As System.Windows.Forms.LinkLabel
     Friend WithEvents lnkCreate As System.Windows.Forms.LinkLabel
     Friend WithEvents lnkCreateTable As System.Windows.Forms.LinkLabel
     Friend WithEvents lstExistingFeatures As System.Windows.Forms.ListBox
     Friend WithEvents groupSQLite As System.Windows.Forms.GroupBox
     Friend WithEvents lnkCreateSQLite As System.Windows.Forms.LinkLabel
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents btnSQLiteSelect As System.Windows.Forms.Button
     Friend WithEvents Label18 As System.Windows.Forms.Label
     Friend WithEvents txtSQLite As System.Windows.Forms.TextBox
 

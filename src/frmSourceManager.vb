@@ -28,7 +28,7 @@ Public Class frmSourceManager
         txtGEOMfields.Enabled = False
         txtFOIDfield.Enabled = False
 
-        Label9.Text = "(eg Trees)"
+        lblTableExample.Text = "(eg Trees)"
 
 
         ' These indexes follow the item order in cboSourceType ("Microsoft Access" = 0 … "SQLite"
@@ -55,7 +55,7 @@ Public Class frmSourceManager
                 lnkTest.Enabled = True
                 txtFOIDfield.Text = "FOID"
                 txtGEOMfields.Enabled = True
-                Label9.Text = "(eg mySchema.tree)"
+                lblTableExample.Text = "(eg mySchema.tree)"
             Case 4
                 groupOracleConnection.Visible = True
                 lnkTest.Enabled = True
@@ -367,7 +367,7 @@ Public Class frmSourceManager
 
     End Sub
 
-    Private Sub btnPostGiSBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPostGiSBrowse.Click
+    Private Sub btnPostGISBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPostGISBrowse.Click
         Dim sFile As String = SelectFile(OpenFileDialog, "Select PostGIS Connection File", "", txtPostGISconnection.Text, "PostGIS connection details files|*.postgisconnection", False)
         If sFile = "" Then Exit Sub
         txtPostGISconnection.Text = sFile
@@ -393,7 +393,7 @@ Public Class frmSourceManager
         frm.ShowDialog()
     End Sub
 
-    Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
+    Private Sub lnkInspectionFields_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkInspectionFields.LinkClicked
         grpInspectionFields.Visible = Not grpInspectionFields.Visible
     End Sub
 
@@ -584,7 +584,7 @@ Public Class frmSourceManager
         CopyBlankDB(sNewDB, ".sqlite")
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub btnSQLiteSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSQLiteSelect.Click
         Dim sFile As String = SelectFile(OpenFileDialog, "Select SQLite/SpaciaLite File", "", txtSQLite.Text, "All SQLite Files|*.sqlite;*.db", False)
         If sFile = "" Then Exit Sub
         txtSQLite.Text = sFile

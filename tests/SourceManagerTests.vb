@@ -84,13 +84,13 @@ Public Class SourceManagerTests
         frm.cboSourceType.SelectedIndex = 3
         Assert.True(frm.groupPostGIS.Visible)
         Assert.True(frm.lnkTest.Enabled)
-        Assert.Equal("(eg mySchema.tree)", frm.Label9.Text)
+        Assert.Equal("(eg mySchema.tree)", frm.lblTableExample.Text)
         ' An existing source keeps its geometry field when it becomes SQLite.
         frm.cboSourceType.SelectedIndex = 5
         Assert.True(frm.groupSQLite.Visible)
         Assert.True(frm.txtFOIDfield.Enabled)
         Assert.Equal("East,North", frm.txtGEOMfields.Text)
-        Assert.Equal("(eg Trees)", frm.Label9.Text)
+        Assert.Equal("(eg Trees)", frm.lblTableExample.Text)
     End Sub
 
     <Fact>
@@ -109,16 +109,16 @@ Public Class SourceManagerTests
     Public Sub TheInspectionRelationsShowAndHide()
         Dim frm = Shown(Of frmSourceManager)()
         Dim bBefore As Boolean = frm.grpInspectionFields.Visible
-        CallPrivate(frm, "LinkLabel1_LinkClicked", frm.LinkLabel1, Nothing)
+        CallPrivate(frm, "lnkInspectionFields_LinkClicked", frm.lnkInspectionFields, Nothing)
         Assert.NotEqual(bBefore, frm.grpInspectionFields.Visible)
-        CallPrivate(frm, "LinkLabel1_LinkClicked", frm.LinkLabel1, Nothing)
+        CallPrivate(frm, "lnkInspectionFields_LinkClicked", frm.lnkInspectionFields, Nothing)
         Assert.Equal(bBefore, frm.grpInspectionFields.Visible)
     End Sub
 
     <Fact>
     Public Sub BrowsePutsTheChosenFileInTheConnectionBox()
         Dim frm = Shown(Of frmSourceManager)()
-        Dim btnBrowse As Button() = {frm.btnSelect, frm.btnSelectSQL, frm.btnMXDsearch, frm.btnPostGiSBrowse, frm.btnOracleSelect, frm.Button1}
+        Dim btnBrowse As Button() = {frm.btnSelect, frm.btnSelectSQL, frm.btnMXDsearch, frm.btnPostGISBrowse, frm.btnOracleSelect, frm.btnSQLiteSelect}
         Dim txtFile As TextBox() = {frm.txtMDB, frm.txtSQLconnection, frm.txtMXD, frm.txtPostGISconnection, frm.txtOracleConnection, frm.txtSQLite}
         Dim sExtensions As String() = {".csv", ".sqlconnection", ".mxd", ".postgisconnection", ".oracleconnection", ".db"}
         For iType As Integer = 0 To 5
