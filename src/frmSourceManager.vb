@@ -298,7 +298,7 @@ Public Class frmSourceManager
     ''' </summary>
     Private Sub LoadExistingFeatures()
         IO.Directory.CreateDirectory(GetMyDaldarixFormsFolder())
-        Dim sJSONfiles As String() = System.IO.Directory.GetFiles((GetMyDaldarixFormsFolder), "*.JSN")
+        Dim sJSONfiles As String() = System.IO.Directory.GetFiles(GetMyDaldarixFormsFolder(), "*.JSN")
         lstExistingFeatures.Items.Clear()
         For Each sFile As String In sJSONfiles
             lstExistingFeatures.Items.Add(System.IO.Path.GetFileNameWithoutExtension(sFile))
@@ -401,10 +401,10 @@ Public Class frmSourceManager
     ''' Copies install\K-DB&lt;ext&gt; to &lt;data folder&gt;\DBs\&lt;name&gt;&lt;ext&gt;, e.g.
     ''' "Trees" + ".sqlite" gives ...\DBs\Trees.sqlite.
     ''' </summary>
-    Private Function CopyBlankDB(ByVal s As String, ByVal sEXT As String) As Boolean
+    Private Function CopyBlankDB(ByVal sDBname As String, ByVal sEXT As String) As Boolean
         Dim sDBfolder As String = GetMyDaldarixDesktopDataFolder() & "\DBs"
         IO.Directory.CreateDirectory(sDBfolder)
-        sDBfolder = sDBfolder & "\" & s & sEXT
+        sDBfolder = sDBfolder & "\" & sDBname & sEXT
         Dim sTemplateDB As String = getAppPath() + "\install\K-DB" + sEXT
         If IO.File.Exists(sTemplateDB) = False Then
             MessageBox.Show("Template accdb Now Found")
@@ -500,19 +500,19 @@ Public Class frmSourceManager
                 ' PHOTO, SKETCH and LIST are always TEXT(99). TEXT uses FieldLength, or 32 when it
                 ' is 0 or unparsable; e.g. "50" gives TEXT(50).
                 If sFieldType = "TEXT" Or sFieldType = "PHOTO" Or sFieldType = "SKETCH" Or sFieldType = "LIST" Then
-                    Dim iFieldLengthf As String = pelritoUtils.ToInt(pelritoUtils.ExtractJSONfield("FieldLength", line))
-                    If sFieldType = "PHOTO" Or sFieldType = "SKETCH" Or sFieldType = "LIST" Then iFieldLengthf = 99
-                    If iFieldLengthf = 0 Then
-                        iFieldLengthf = 32
+                    Dim iFieldLength As Integer = pelritoUtils.ToInt(pelritoUtils.ExtractJSONfield("FieldLength", line))
+                    If sFieldType = "PHOTO" Or sFieldType = "SKETCH" Or sFieldType = "LIST" Then iFieldLength = 99
+                    If iFieldLength = 0 Then
+                        iFieldLength = 32
                     End If
-                    sDBtype = "TEXT(" & iFieldLengthf.ToString & ")"
+                    sDBtype = "TEXT(" & iFieldLength.ToString & ")"
                 Else
                     If sFieldType = "NUMERIC" Then
-                        Dim iFieldLength As String = pelritoUtils.ToInt(pelritoUtils.ExtractJSONfield("FieldLength", line))
+                        Dim iFieldLength As Integer = pelritoUtils.ToInt(pelritoUtils.ExtractJSONfield("FieldLength", line))
                         If iFieldLength = 0 Then
                             iFieldLength = 10
                         End If
-                        Dim iFieldDecimals As String = pelritoUtils.ToInt(pelritoUtils.ExtractJSONfield("FieldDecimals", line))
+                        Dim iFieldDecimals As Integer = pelritoUtils.ToInt(pelritoUtils.ExtractJSONfield("FieldDecimals", line))
                         ' Zero decimals gives INTEGER, anything else NUMBER.
                         If iFieldDecimals = 0 Then
                             sDBtype = "INTEGER"
