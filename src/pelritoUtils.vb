@@ -328,10 +328,9 @@ Public Class pelritoUtils
             intloc = strline.IndexOf(delim, intloc + 1)
             If intloc = -1 Then Return strret
         Next i
-        Dim intend As Long = strline.IndexOf(delim, intloc + 1)
+        Dim intend As Integer = strline.IndexOf(delim, intloc + 1)
         If intend = -1 Then intend = strline.Length
-        Dim strret1 As String = strline.Substring(intloc + 1, intend - intloc - 1)
-        strret = strret1
+        strret = strline.Substring(intloc + 1, intend - intloc - 1)
         Return strret
     End Function
     Public Shared Function getCSVRemainingFields(iField As String, strLine As String, Optional delim As String = ",")
